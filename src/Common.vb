@@ -70,15 +70,15 @@ Module Common
     End Function
 
     ''' <summary>
-    ''' バックスラッシュを後付けする
+    ''' ディレクトリ区切り文字（Windowsではバックスラッシュ）を後付けする
     ''' </summary>
     ''' <param name="pstrValue"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
     Friend Function GetAddYenString(pstrValue As String) As String
 
-        If Right$(pstrValue, 1) <> "\" Then
-            Return pstrValue & "\"
+        If Right$(pstrValue, 1) <> IO.Path.DirectorySeparatorChar Then
+            Return pstrValue & IO.Path.DirectorySeparatorChar
         End If
 
         Return pstrValue
