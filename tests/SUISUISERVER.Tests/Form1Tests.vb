@@ -21,6 +21,33 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub FolderButtonPutsPickedFolderIntoFolderBox()
+        Using h As New Harness()
+            Dim lstrPicked As String = h.Folder & "picked"
+            Directory.CreateDirectory(lstrPicked)
+            Dim lbooOk As Boolean = True
+            ' The user picks a folder in the picker's window, then presses OK or Cancel.
+            Using lobjUser As New Timer With {.Interval = 50}
+                AddHandler lobjUser.Tick,
+                    Sub()
+                        For Each lobjPicker In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot h.Form AndAlso f.Visible AndAlso f.CancelButton IsNot Nothing).ToList()
+                            h.Form.fbdWork.SelectedPath = lstrPicked
+                            If lbooOk Then lobjPicker.AcceptButton.PerformClick() Else lobjPicker.CancelButton.PerformClick()
+                        Next
+                    End Sub
+                lobjUser.Start()
+                h.Form.btnFolder.PerformClick()
+                Assert.Equal(lstrPicked & Path.DirectorySeparatorChar, h.Form.txtFolder.Text)
+
+                lstrPicked = h.Folder & "other"
+                lbooOk = False
+                h.Form.btnFolder.PerformClick()
+                Assert.Equal(h.Folder & "picked" & Path.DirectorySeparatorChar, h.Form.txtFolder.Text)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StartListeningDrawsQrThenStopClearsIt()
         Using h As New Harness()
             h.Start()
