@@ -124,6 +124,11 @@ Public Class Form2
                     Do Until t.EndOfData
                         strWork = t.ReadFields
                         strWork2 = tx.ReadLine
+                        ' A quoted field may hold line breaks, and t skips blank lines: tx reads on to
+                        ' the line where t stopped, leaving out blank lines before the row.
+                        Do While tx.LineNumber <> t.LineNumber
+                            strWork2 = IIf(strWork2 = "", "", strWork2 & Environment.NewLine) & tx.ReadLine
+                        Loop
 
                         If Not (My.Settings.Import1Row And intCount = 1) Then
                             ' A row with fewer fields than the chosen column stops the whole

@@ -66,6 +66,10 @@ Public Class Form2Tests
             h.Import("""1"",""東京,本社""" & vbCrLf, "2", pbooShiftJis:=True, pbooQuoted:=True)
             Assert.Equal({"東京,本社.csv"}, h.FilesFolder())
             Assert.Equal(lobjShiftJis.GetBytes("""1"",""東京,本社""" & Environment.NewLine), File.ReadAllBytes(h.Folder & "Files/東京,本社.csv"))
+
+            ' A quoted line break keeps the two lines in one row; they and a blank line keep the next rows in step.
+            h.Import("1,K1,""a" & vbCrLf & "b""" & vbCrLf & vbCrLf & "2,K2,c" & vbCrLf, "2", pbooQuoted:=True)
+            Assert.Equal({"1,K1,""a", "b""", "2,K2,c"}, File.ReadAllLines(h.Folder & "Files/K1.csv").Concat(File.ReadAllLines(h.Folder & "Files/K2.csv")))
         End Using
     End Sub
 
