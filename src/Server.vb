@@ -350,6 +350,9 @@ Public Class Server
                     Catch ex As Exception
                         Throw New Exception(My.Resources.msg015 + vbCrLf + ex.Message)
                     End Try
+                    If strData.Length < 32 Then
+                        Throw New Exception(My.Resources.msg015)
+                    End If
 
 
                 Case Else
@@ -600,7 +603,7 @@ Public Class Server
             '***** Recv
             intRecvLen = 0
             While (pintLen <> intRecvLen)
-                If pobjSock.Poll(-1, Net.Sockets.SelectMode.SelectRead) = True Then
+                If pobjSock.Poll(pobjSock.ReceiveTimeout * 1000, Net.Sockets.SelectMode.SelectRead) = True Then
                     If pintLen - intRecvLen > 100 * 1024 Then
                         intLen = pobjStream.Read(bytData, 0, 100 * 1024)
                     Else
@@ -640,7 +643,7 @@ Public Class Server
             '***** Recv
             intRecvLen = 0
             While (pintLen <> intRecvLen)
-                If pobjSock.Poll(-1, Net.Sockets.SelectMode.SelectRead) = True Then
+                If pobjSock.Poll(pobjSock.ReceiveTimeout * 1000, Net.Sockets.SelectMode.SelectRead) = True Then
                     If pintLen - intRecvLen > 100 * 1024 Then
                         intLen = pobjStream.Read(bytData, 0, 100 * 1024)
                     Else

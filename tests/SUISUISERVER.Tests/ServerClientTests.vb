@@ -67,6 +67,12 @@ Public Class ServerClientTests
                 lobjRaw.GetStream().Write(lbytHeader, 0, lbytHeader.Length)
                 Harness.WaitFor(Function() lobjEvents.Any(Function(e) e.StartsWith("mClient_Error") AndAlso e.Contains(My.Resources.msg014)))
             End Using
+            ' A right header whose body is too short to hold the client key.
+            Using lobjRaw As New Net.Sockets.TcpClient("127.0.0.1", lintPort)
+                Dim lbytHeader = Text.Encoding.ASCII.GetBytes("0000000004" & "4" & "00002" & "abcd")
+                lobjRaw.GetStream().Write(lbytHeader, 0, lbytHeader.Length)
+                Harness.WaitFor(Function() lobjEvents.Any(Function(e) e = "mClient_Error:" & My.Resources.msg015))
+            End Using
 
             Assert.Equal("error:" & My.Resources.msg506, Harness.Send(lintPort, lstrClient, "301"))
             Assert.Contains(lobjEvents, Function(e) e.StartsWith("mClient_Error") AndAlso e.Contains(My.Resources.msg016))
