@@ -330,17 +330,17 @@ Public Class Client
         Dim lstrRecvBuff As String = ""
         Dim lobjNetStream As Net.Sockets.NetworkStream = Nothing
 
-        'サーバーのIPアドレスをIPアドレス形式に変換する
-        lobjAddress = Net.IPAddress.Parse(mServerIp)
-
-        'エンドポイントを設定する
-        lobjIpEndPoint = New Net.IPEndPoint(lobjAddress, mServerPort)
-
         lstrRecvBuff = lstrRecvBuff.PadRight(12, "_")
 
         Try
 
             Try
+
+                'サーバーのIPアドレスをIPアドレス形式に変換する
+                lobjAddress = Net.IPAddress.Parse(mServerIp)
+
+                'エンドポイントを設定する
+                lobjIpEndPoint = New Net.IPEndPoint(lobjAddress, mServerPort)
 
                 RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg510)
 

@@ -120,7 +120,12 @@ Public Class ServerClientTests
                                                If pintStatus = Client.EVENT_STATUS.mError Then lstrEvent = pstrMessage
                                            End Sub
         Try
-            Assert.True(lobjClient.StartRequest("127.0.0.1", lintPort, "HT01", "301", lstrFolder, lstrError))
+            ' A host name is no address: the request ends in an error, and the client is free again.
+            Assert.True(lobjClient.StartRequest("localhost", lintPort, "HT01", "301", lstrFolder, lstrError))
+            Harness.WaitFor(Function() lstrEvent IsNot Nothing)
+            Assert.StartsWith(My.Resources.msg512 & vbCrLf, lstrEvent)
+            lstrEvent = Nothing
+            Harness.WaitFor(Function() lobjClient.StartRequest("127.0.0.1", lintPort, "HT01", "301", lstrFolder, lstrError))
             Assert.False(lobjClient.StartRequest("127.0.0.1", lintPort, "HT01", "301", lstrFolder, lstrError))
             Assert.Equal(My.Resources.msg501, lstrError)
             lobjClient.AbortRequest()
