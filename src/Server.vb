@@ -342,7 +342,7 @@ Public Class Server
 
             '***** Check Header
             Select Case CInt(strData.Substring(11, 5))
-                Case 2
+                Case COMMAND_STATUS.mConnect
                     '마스터테이블 데이터 요청 (Client->Server)
                     '3.1 STX(1byte)전문길이(10byte)CD(1byte)구분자(1byte)요청기관(20byte)요청업무(20byte)조회구분(1byte)법인번호(13byte)
                     Try
@@ -487,7 +487,7 @@ Public Class Server
 
                 '***** Check Header
                 Select Case CInt(strData.Substring(11, 5))
-                    Case 1
+                    Case COMMAND_STATUS.mSuccess
                         If intBodyLength <> 0 Then
                             Throw New Exception(My.Resources.msg020)
                         End If
@@ -559,7 +559,7 @@ Public Class Server
 
                 '***** Check Header
                 Select Case CInt(strData.Substring(11, 5))
-                    Case 1
+                    Case COMMAND_STATUS.mSuccess
                         RecvFile(pobjClient.mSock, objStream, pobjClient.mLocalFilePath, intBodyLength)
 
                     Case Else
