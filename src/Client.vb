@@ -189,7 +189,7 @@ Public Class Client
 
             lintRecv = 0
 
-            RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg508 & vbCrLf & CType(lintRecv, String) & "/" & CType(pintLen, String))
+            RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg508 & vbCrLf & lintRecv & "/" & pintLen)
 
             lDateTime = Now
 
@@ -198,7 +198,7 @@ Public Class Client
                 If pobjSock.Poll(1000 * 100, Net.Sockets.SelectMode.SelectRead) = True Then
 
                     If DateDiff(DateInterval.Second, lDateTime, Now) > 1 Then
-                        RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg508 & vbCrLf & CType(lintRecv, String) & "/" & CType(pintLen, String))
+                        RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg508 & vbCrLf & lintRecv & "/" & pintLen)
                         lDateTime = Now
                     End If
 
@@ -227,7 +227,7 @@ Public Class Client
             Loop
         End Using
 
-        RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg508 & vbCrLf & CType(lintRecv, String) & "/" & CType(pintLen, String))
+        RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg508 & vbCrLf & lintRecv & "/" & pintLen)
 
         Return True
 
@@ -277,7 +277,7 @@ Public Class Client
 
             lintSend = 0
 
-            RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg509 & vbCrLf & CType(lintSend, String) & "/" & CType(pintLen, String))
+            RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg509 & vbCrLf & lintSend & "/" & pintLen)
 
             lDateTime = Now
 
@@ -286,7 +286,7 @@ Public Class Client
                 If pobjSock.Poll(1000 * 100, Net.Sockets.SelectMode.SelectWrite) = True Then
 
                     If DateDiff(DateInterval.Second, lDateTime, Now) > 1 Then
-                        RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg509 & vbCrLf & CType(lintSend, String) & "/" & CType(pintLen, String))
+                        RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg509 & vbCrLf & lintSend & "/" & pintLen)
                         lDateTime = Now
                     End If
 
@@ -311,7 +311,7 @@ Public Class Client
             Loop
         End Using
 
-        RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg509 & vbCrLf & CType(lintSend, String) & "/" & CType(pintLen, String))
+        RaiseEvent ClientEvent(EVENT_STATUS.mInformation, "", My.Resources.msg509 & vbCrLf & lintSend & "/" & pintLen)
 
         Return True
 
@@ -325,12 +325,12 @@ Public Class Client
         Dim lstrBuff As String
         Dim lstrCode As String
         Dim lstrFile As String
-        Dim lobjReader As IO.FileInfo
+        Dim lobjFileInfo As IO.FileInfo
         Dim lstrSendBuff As String
-        Dim lstrRecvBuff As String = ""
+        Dim lstrFiller As String = ""
         Dim lobjNetStream As Net.Sockets.NetworkStream = Nothing
 
-        lstrRecvBuff = lstrRecvBuff.PadRight(12, "_")
+        lstrFiller = lstrFiller.PadRight(12, "_")
 
         Try
 
@@ -367,7 +367,7 @@ Public Class Client
             Try
 
                 'サーバーに送信するデータを作る
-                lstrBuff = lstrRecvBuff & mClientKey.PadRight(20, " ") & mRequest
+                lstrBuff = lstrFiller & mClientKey.PadRight(20, " ") & mRequest
 
                 lintLen = mEncoding.GetByteCount(lstrBuff)
 
@@ -525,14 +525,14 @@ Public Class Client
 
                     Try
 
-                        lobjReader = New System.IO.FileInfo(lstrFile)
+                        lobjFileInfo = New System.IO.FileInfo(lstrFile)
 
-                        If lobjReader.Length > 16777216 Then
+                        If lobjFileInfo.Length > 16777216 Then
                             Throw New Exception(My.Resources.msg525)
                         End If
 
                         'データ長に符号を付ける
-                        lstrSendBuff = Format(lobjReader.Length, My.Resources.msg529)
+                        lstrSendBuff = Format(lobjFileInfo.Length, My.Resources.msg529)
                         lstrSendBuff = lstrSendBuff & Right$(GetCD(lstrSendBuff), 1)
 
                         'ステータスコードを付加する
@@ -544,7 +544,7 @@ Public Class Client
                         End If
 
                         'ファイルを送信する
-                        If SendFile(mSock, lobjNetStream, lstrFile, CInt(lobjReader.Length)) = False Then
+                        If SendFile(mSock, lobjNetStream, lstrFile, CInt(lobjFileInfo.Length)) = False Then
                             Exit Sub
                         End If
 
@@ -556,7 +556,7 @@ Public Class Client
 
                         Exit Sub
                     Finally
-                        lobjReader = Nothing
+                        lobjFileInfo = Nothing
                     End Try
 
                 Else
