@@ -134,7 +134,7 @@ Public Class Form1
 
     Private Sub Form1_Closed(sender As Object, e As EventArgs) Handles MyBase.Closed
 
-        My.Settings.IpAddress = CType(Me.cmbIpAddress.SelectedItem(), String)
+        My.Settings.IpAddress = Me.cmbIpAddress.SelectedItem
         My.Settings.PortNumber = Me.txtPortNumber.Text
         My.Settings.SystemFolder = Me.txtFolder.Text
         My.Settings.Save()
@@ -183,7 +183,7 @@ Public Class Form1
 
         Try
 
-            Dim lstrHtNoLog As String = CType(IIf(pstrHtNo.TrimEnd = "", "", " " & pstrHtNo.TrimEnd & "(" & pstrHtIpAddress.TrimEnd & ")"), String)
+            Dim lstrHtNoLog As String = IIf(pstrHtNo.TrimEnd = "", "", " " & pstrHtNo.TrimEnd & "(" & pstrHtIpAddress.TrimEnd & ")")
             Dim lstrLog As String = "[" & Format(Now, "yyyy/MM/dd HH:mm:ss") & lstrHtNoLog & "]" & pstrValue
 
             Me.lstHistory.Items.Insert(0, lstrLog)
@@ -279,9 +279,9 @@ Public Class Form1
                     End If
 
                     ' サーバーの起動
-                    Dim pstrErrMegs As String = ""
-                    If Not mdlElvitroServer.StartServer("", CStr(Me.cmbIpAddress.SelectedItem), CInt(Me.txtPortNumber.Text), pstrErrMegs) Then
-                        MsgBox(pstrErrMegs, MsgBoxStyle.Exclamation)
+                    Dim lstrErrorMessage As String = ""
+                    If Not mdlElvitroServer.StartServer("", Me.cmbIpAddress.SelectedItem, CInt(Me.txtPortNumber.Text), lstrErrorMessage) Then
+                        MsgBox(lstrErrorMessage, MsgBoxStyle.Exclamation)
                         Exit Sub
                     End If
 
@@ -342,13 +342,12 @@ Public Class Form1
 
 #Region "イベント処理"
 
-    Private Sub pubElvitroServer_ServerEvent(pobjHandle As Object, pintStatus As Server.EVENT_STATUS, pstrClientIp As String, pstrClientKey As String, pstrRequest As String, pstrTag As String, pstrMessage As String) Handles mdlElvitroServer.ServerEvent
+    Private Sub mdlElvitroServer_ServerEvent(pobjHandle As Object, pintStatus As Server.EVENT_STATUS, pstrClientIp As String, pstrClientKey As String, pstrRequest As String, pstrTag As String, pstrMessage As String) Handles mdlElvitroServer.ServerEvent
 
         Dim larrSplit() As String = Nothing
         Dim lstrResponse As String = ""
         Dim lintTotal As Integer = 0
         Dim lstrMessage As String = ""
-        Dim larrField(10) As String
 
         Dim lstrFilePath As String
         Dim lstrFilePathFrom As String
@@ -621,7 +620,7 @@ Public Class Form1
 
     Private Sub lstHistory_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstHistory.SelectedIndexChanged
 
-        Me.txtHistory.Text = CType(Me.lstHistory.SelectedItem(), String)
+        Me.txtHistory.Text = Me.lstHistory.SelectedItem
 
     End Sub
 
