@@ -41,7 +41,7 @@ Public Class Form2
     End Sub
 
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnReturn.Click
+    Private Sub btnReturn_Click(sender As Object, e As EventArgs) Handles btnReturn.Click
         Me.Close()
     End Sub
 
